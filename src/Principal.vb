@@ -50,6 +50,35 @@ Module Procedimentos
         End Try
     End Function
 
+    Public Sub Comecar()
+        Try
+            IP = Left(frmPrincipal.txtIP.Text, InStr(frmPrincipal.txtIP.Text, ":") - 1)
+            Porta = Right(frmPrincipal.txtIP.Text, Len(frmPrincipal.txtIP.Text) - InStr(frmPrincipal.txtIP.Text, ":"))
+            Rcon = frmPrincipal.txtRcon.Text
+            SocketNO = CInt(frmPrincipal.txtSocket.Text)
+            If Not Sr.Connect(New IPEndPoint(IPAddress.Parse(IP), CInt(Porta)), Rcon) Then
+                Exit Sub
+            End If
+            receivingUdpClient = New UdpClient(SocketNO)
+            Dim IPRede As IPAddress = Array.Find(Dns.GetHostAddresses(Dns.GetHostName), Function(a) a.AddressFamily = AddressFamily.InterNetwork)
+            mapper.Add(SocketNO, "UDP", SocketNO, IPRede.ToString, True, "CS Bot")
+            Sr.SendCommand("logaddress_add " & IPLocal & ":" & SocketNO)
+            Limpar_Users()
+            Ler_CMD()
+            Ler_CMD2()
+            Ler_Mapas()
+            frmPrincipal.NewInitialize()
+            frmPrincipal.btnStart.Enabled = False
+            frmPrincipal.btnStop.Enabled = True
+            frmPrincipal.txtIP.ReadOnly = True
+            frmPrincipal.txtRcon.ReadOnly = True
+            frmPrincipal.txtSocket.ReadOnly = True
+            frmPrincipal.NotifyIcon1.Text = "CS Bot - Running"
+            frmPrincipal.StartToolStripMenuItem.Text = "Stop"
+        Catch ex As Exception
+        End Try
+    End Sub
+
     Public Sub Parar()
         Try
             IP = Left(frmPrincipal.txtIP.Text, InStr(frmPrincipal.txtIP.Text, ":") - 1)
