@@ -160,6 +160,7 @@ Module Procedimentos
         Dim Path As String = System.Environment.CurrentDirectory
         If IO.File.Exists(Path & "\steams.ini") = False Then
             Dim Gravar As New IO.StreamWriter(Path & "\steams.ini", True)
+            Gravar.Close()
         End If
         If IO.File.Exists(Path & "\settings.ini") = False Then
             Dim Gravar As New IO.StreamWriter(Path & "\settings.ini", True)

@@ -4,11 +4,9 @@ Public Class frmAdmins
         Try
             Dim Path As String = Environment.CurrentDirectory
             Dim sr As New System.IO.StreamReader(Path & "\steams.ini")
-            Do
-                ' On an empty file the first ReadLine returns Nothing, so Add throws and the Catch
-                ' leaves the list empty, as with a missing file.
+            Do Until sr.EndOfStream = True
                 LBAdmins.Items.Add(sr.ReadLine)
-            Loop Until sr.EndOfStream = True
+            Loop
             sr.Close()
         Catch ex As Exception
 

@@ -57,7 +57,7 @@ Public Class frmPrincipal
                 Else
                     Dim reader As StreamReader
                     reader = New StreamReader(Caminho & "\steams.ini")
-                    Do
+                    Do Until reader.EndOfStream
                         steamids = reader.ReadLine
                         steamids = Microsoft.VisualBasic.Right(steamids, Len(steamids) - InStr(steamids, "- ") - 1)
                         If Steamid = steamids Then
@@ -65,7 +65,7 @@ Public Class frmPrincipal
                             Comandos(returnData)
                             Exit Do
                         End If
-                    Loop Until reader.EndOfStream
+                    Loop
                     reader.Close()
                 End If
             ElseIf InStr(returnData, "switched from team") Then
