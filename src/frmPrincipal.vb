@@ -101,7 +101,7 @@ Public Class frmPrincipal
     End Sub
 
     Private Sub frmPrincipal_Resize(sender As Object, e As EventArgs) Handles Me.Resize
-        If WindowState = FormWindowState.Minimized Then
+        If WindowState = FormWindowState.Minimized And Not NotifyIcon1.Visible Then
             Me.Hide()
             NotifyIcon1.Visible = True
         End If
