@@ -85,12 +85,15 @@ Module Procedimentos
             Porta = Right(frmPrincipal.txtIP.Text, Len(frmPrincipal.txtIP.Text) - InStr(frmPrincipal.txtIP.Text, ":"))
             Rcon = frmPrincipal.txtRcon.Text
             Dim Sr2 As New CSSRcon
-            If Sr2.Connect(New IPEndPoint(IPAddress.Parse(IP), CInt(Porta)), Rcon) Then
-                While Not Sr2.Connected
-                    'wait
-                End While
-            End If
-            Sr2.SendCommand("logaddress_del " & IPLocal & ":" & frmPrincipal.txtSocket.Text)
+            Try
+                If Sr2.Connect(New IPEndPoint(IPAddress.Parse(IP), CInt(Porta)), Rcon) Then
+                    While Not Sr2.Connected
+                        'wait
+                    End While
+                End If
+                Sr2.SendCommand("logaddress_del " & IPLocal & ":" & frmPrincipal.txtSocket.Text)
+            Catch ex As Exception
+            End Try
             frmPrincipal.lblPassword.Text = "Unknown"
             frmPrincipal.lblPassword.ForeColor = Color.Black
             ThreadReceive.Abort()
@@ -182,6 +185,7 @@ Module Procedimentos
         Dim Ler As New IO.StreamReader(Path & "\cmd.ini")
         Do Until Ler.EndOfStream
             Dim lines As String = Ler.ReadLine
+            If InStr(lines, "|") = 0 Then Continue Do
             Dim cmds As String() = lines.Split(CChar("|"))
             CMD(INT_CMD).input = UCase(cmds(0))
             CMD(INT_CMD).output = cmds(1)
@@ -196,6 +200,7 @@ Module Procedimentos
         Dim Ler As New IO.StreamReader(Path & "\cmd2.ini")
         Do Until Ler.EndOfStream
             Dim lines As String = Ler.ReadLine
+            If InStr(lines, "|") = 0 Then Continue Do
             Dim cmds As String() = lines.Split(CChar("|"))
             If InStr(cmds(0), "%") Then
                 CMD2(INT_CMD2).input = UCase(cmds(0))
@@ -218,6 +223,7 @@ Module Procedimentos
         Dim Ler As New IO.StreamReader(Path & "\maps.ini")
         Do Until Ler.EndOfStream
             Dim lines As String = Ler.ReadLine
+            If InStr(lines, "|") = 0 Then Continue Do
             Dim cmds As String() = lines.Split(CChar("|"))
             Maps(INT_Maps).input = UCase(cmds(0))
             Maps(INT_Maps).output = cmds(1)

@@ -25,7 +25,10 @@ Public Class frmPrincipal
     Private Sub frmPrincipal_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         If btnStop.Enabled = True Then
             Try
-                Sr.SendCommand("logaddress_del " & IPLocal & ":" & txtSocket.Text)
+                Try
+                    Sr.SendCommand("logaddress_del " & IPLocal & ":" & txtSocket.Text)
+                Catch ex As Exception
+                End Try
                 Sr.Disconnect()
                 ThreadReceive.Abort()
                 receivingUdpClient.Close()

@@ -137,9 +137,11 @@ Public Class BotTests
             End Sub)
     End Sub
 
-    ' Start, Stop, and Start again from the menu: the bot reads the log once more.
+    ' Start, Stop, and Start again from the menu, with a blank line in cmd.ini: the bot reads
+    ' the log once more. Stop then stops the bot even when the server can't be reached.
     <Fact>
     Public Sub StartAndStop()
+        Dim shipped As String = File.ReadAllText("cmd.ini")
         Run(Sub(w)
                 w.btnStart.PerformClick()
                 WaitFor("logaddress_add 127.0.0.1:27199")
@@ -151,10 +153,16 @@ Public Class BotTests
                 Assert.True(w.btnStart.Enabled)
                 Assert.False(w.txtIP.ReadOnly)
                 Assert.Equal("Unknown", w.lblPassword.Text)
+                File.WriteAllText("cmd.ini", vbLf & shipped)
                 w.StartToolStripMenuItem.PerformClick()
                 Say("!RR")
                 WaitFor("mp_restartgame 1")
+                w.txtIP.Text = "127.0.0.1:27117"
+                w.btnStop.PerformClick()
+                Assert.True(w.btnStart.Enabled)
+                Sr.SendCommand("logaddress_del 127.0.0.1:27199")
             End Sub)
+        File.WriteAllText("cmd.ini", shipped)
     End Sub
 
     <Fact>
