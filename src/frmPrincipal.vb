@@ -62,7 +62,7 @@ Public Class frmPrincipal
                     reader = New StreamReader(Caminho & "\steams.ini")
                     Do Until reader.EndOfStream
                         steamids = reader.ReadLine
-                        steamids = Microsoft.VisualBasic.Right(steamids, Len(steamids) - InStr(steamids, "- ") - 1)
+                        steamids = Mid(steamids, InStr(steamids, "- ") + 2)
                         If Steamid = steamids Then
                             laststeam = Steamid
                             Comandos(returnData)

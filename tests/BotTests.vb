@@ -219,7 +219,7 @@ Public Class BotTests
     End Sub
 
     ' With the empty steams.ini of a first run, a player's chat line is ignored and the bot
-    ' goes on reading the log.
+    ' goes on reading the log; an admin listed after a blank line is then heard.
     <Fact>
     Public Sub ChatWithNoAdminsIsIgnored()
         Run(Settings, "", Sub(w)
@@ -228,6 +228,9 @@ Public Class BotTests
                               Sr.SendCommand("sv_password after")
                               WaitUntil(Function() w.lblPassword.Text = "after")
                               Assert.DoesNotContain("mp_restartgame", Seen())
+                              File.WriteAllText("steams.ini", vbLf & Alice)
+                              Say("!RR")
+                              WaitFor("mp_restartgame 1")
                           End Sub)
     End Sub
 
