@@ -92,7 +92,7 @@ Public Class frmPrincipal
             Dim parts() As String
             parts = su.Split(" ")
             su = parts(2)
-            lblPassword.Text = su.Replace("""", "")
+            BeginInvoke(Sub() lblPassword.Text = su.Replace("""", ""))
         End If
         NewInitialize()
     End Sub
