@@ -157,10 +157,10 @@ Public Class BotTests
                 w.StartToolStripMenuItem.PerformClick()
                 Say("!RR")
                 WaitFor("mp_restartgame 1")
+                Sr.SendCommand("logaddress_del 127.0.0.1:27199") ' after the bot has its answer
                 w.txtIP.Text = "127.0.0.1:27117"
                 w.btnStop.PerformClick()
                 Assert.True(w.btnStart.Enabled)
-                Sr.SendCommand("logaddress_del 127.0.0.1:27199")
             End Sub)
         File.WriteAllText("cmd.ini", shipped)
     End Sub
